@@ -5,7 +5,7 @@ Public Class Form1Tests
     Shared ReadOnly extracted() As String = {"avrdude.conf", "avrdude.exe", "libusb0.dll", "micronucleus.exe", "t45_default.hex", "t85_default.hex"}
     Shared ReadOnly ports() As String = New Devices.Computer().Ports.SerialPortNames.ToArray()
 
-    Shared Function Extracted_Exist() As Boolean
+    Shared Function AnyExtracted() As Boolean
         Return extracted.Any(Function(name) File.Exists(Path.Combine(temp, name)))
     End Function
 
@@ -18,7 +18,8 @@ Public Class Form1Tests
         Return form
     End Function
 
-    ' Runs the action, answering each message box that it shows; returns the boxes' texts.
+    ' Runs the action, answering each message box that it shows (Mono's MessageBoxForm); returns
+    ' the boxes' texts.
     Shared Function Answering(answer As DialogResult, action As Action) As List(Of String)
         Dim texts As New List(Of String)
         Dim timer As New Timer With {.Interval = 50}
@@ -64,7 +65,7 @@ Public Class Form1Tests
                    End Sub)
         Assert.Equal(ports, listed)
         Assert.Equal(If(ports.FirstOrDefault(), ""), selected)
-        Assert.False(Extracted_Exist())
+        Assert.False(AnyExtracted())
     End Sub
 
     <Fact>
@@ -108,7 +109,7 @@ Public Class Form1Tests
                 form.Button2.PerformClick()
             End Sub)
         Assert.Equal({flashPrompt, flashPrompt, micronucleusPrompt}, shown)
-        Assert.False(Extracted_Exist())
+        Assert.False(AnyExtracted())
         form.Close()
     End Sub
 
