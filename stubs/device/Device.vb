@@ -48,7 +48,7 @@ Module Device
                     Reply()
                 Case &H51 ' Cmnd_STK_LEAVE_PROGMODE
                     For a = 0 To flash.Length - 1 Step 16
-                        If Array.Exists(flash.Skip(a).Take(16).ToArray(), Function(b) b <> &HFF) Then
+                        If flash.Skip(a).Take(16).Any(Function(b) b <> &HFF) Then
                             Console.Error.WriteLine("flash {0:X4} {1}", a, BitConverter.ToString(flash, a, 16).Replace("-", ""))
                         End If
                     Next
