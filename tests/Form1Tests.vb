@@ -170,7 +170,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Sub MicronucleusIsExtractedAndStarted()
+    Sub MicronucleusIsExtractedAndTheMessageShows()
         Dim form = Open("en-US")
         form.ComboBox1.Text = "COM3"
         Dim shown = Answering(DialogResult.OK, Sub() form.Button2.PerformClick())
