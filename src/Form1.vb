@@ -27,9 +27,9 @@ Public Class Form1
         ' The resource must be a byte array. Any other type fails this conversion with an
         ' exception.
         Dim temp() As Byte = File
-        ' Append is True, so an existing file is extended rather than replaced. clean_files at
-        ' load removes copies left over from earlier runs.
-        My.Computer.FileSystem.WriteAllBytes(FilePath, temp, True)
+        ' A file already extracted in this session is kept, as a running avrdude.exe cannot be
+        ' written. clean_files at load removes copies left over from earlier runs.
+        If Not My.Computer.FileSystem.FileExists(FilePath) Then My.Computer.FileSystem.WriteAllBytes(FilePath, temp, False)
     End Sub
 
     Function SafePortName(ByVal portName As String) As String
@@ -74,10 +74,10 @@ Public Class Form1
                     ' With CheckBox2 checked, /k keeps the console open so avrdude's output can be
                     ' read. Otherwise /c closes it when avrdude exits. Shell returns at once
                     ' without waiting for either.
-                    Shell("cmd.exe /k" & path & "\avrdude -C" & path & "\avrdude.conf -v -pattiny45 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:" & path & "\t45_default.hex:i", AppWinStyle.MinimizedFocus)
+                    Shell("cmd.exe /k""""" & path & "\avrdude"" -C""" & path & "\avrdude.conf"" -v -pattiny45 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:""" & path & "\t45_default.hex"":i""", AppWinStyle.MinimizedFocus)
 
                 Else
-                    Shell("cmd.exe /c" & path & "\avrdude -C" & path & "\avrdude.conf -v -pattiny45 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:" & path & "\t45_default.hex:i", AppWinStyle.MinimizedFocus)
+                    Shell("cmd.exe /c""""" & path & "\avrdude"" -C""" & path & "\avrdude.conf"" -v -pattiny45 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:""" & path & "\t45_default.hex"":i""", AppWinStyle.MinimizedFocus)
 
                 End If
             End If
@@ -93,10 +93,10 @@ Public Class Form1
                 If CheckBox2.Checked = True Then
                     ' Checking CheckBox1 adds the three fuse writes after the flash write. The
                     ' only gate is the confirmation in CheckBox1_CheckedChanged.
-                    Shell("cmd.exe /k" & path & "\avrdude -C" & path & "\avrdude.conf -v -pattiny45 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:" & path & "\t45_default.hex:i -U lfuse:w:0xe1:m -U hfuse:w:0x5d:m -U efuse:w:0xfe:m", AppWinStyle.MinimizedFocus)
+                    Shell("cmd.exe /k""""" & path & "\avrdude"" -C""" & path & "\avrdude.conf"" -v -pattiny45 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:""" & path & "\t45_default.hex"":i -U lfuse:w:0xe1:m -U hfuse:w:0x5d:m -U efuse:w:0xfe:m""", AppWinStyle.MinimizedFocus)
 
                 Else
-                    Shell("cmd.exe /c" & path & "\avrdude -C" & path & "\avrdude.conf -v -pattiny45 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:" & path & "\t45_default.hex:i -U lfuse:w:0xe1:m -U hfuse:w:0x5d:m -U efuse:w:0xfe:m", AppWinStyle.MinimizedFocus)
+                    Shell("cmd.exe /c""""" & path & "\avrdude"" -C""" & path & "\avrdude.conf"" -v -pattiny45 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:""" & path & "\t45_default.hex"":i -U lfuse:w:0xe1:m -U hfuse:w:0x5d:m -U efuse:w:0xfe:m""", AppWinStyle.MinimizedFocus)
 
                 End If
             End If
@@ -110,10 +110,10 @@ Public Class Form1
                 SaveFromResources(path & "\t85_default.hex", My.Resources.t85_default)
 
                 If CheckBox2.Checked = True Then
-                    Shell("cmd.exe /k" & path & "\avrdude -C" & path & "\avrdude.conf -v -pattiny85 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:" & path & "\t85_default.hex:i", AppWinStyle.MinimizedFocus)
+                    Shell("cmd.exe /k""""" & path & "\avrdude"" -C""" & path & "\avrdude.conf"" -v -pattiny85 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:""" & path & "\t85_default.hex"":i""", AppWinStyle.MinimizedFocus)
 
                 Else
-                    Shell("cmd.exe /c" & path & "\avrdude -C" & path & "\avrdude.conf -v -pattiny85 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:" & path & "\t85_default.hex:i", AppWinStyle.MinimizedFocus)
+                    Shell("cmd.exe /c""""" & path & "\avrdude"" -C""" & path & "\avrdude.conf"" -v -pattiny85 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:""" & path & "\t85_default.hex"":i""", AppWinStyle.MinimizedFocus)
 
                 End If
             End If
@@ -127,10 +127,10 @@ Public Class Form1
                 SaveFromResources(path & "\t85_default.hex", My.Resources.t85_default)
 
                 If CheckBox2.Checked = True Then
-                    Shell("cmd.exe /k" & path & "\avrdude -C" & path & "\avrdude.conf -v -pattiny85 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:" & path & "\t85_default.hex:i -U lfuse:w:0xe1:m -U hfuse:w:0x5d:m -U efuse:w:0xfe:m", AppWinStyle.MinimizedFocus)
+                    Shell("cmd.exe /k""""" & path & "\avrdude"" -C""" & path & "\avrdude.conf"" -v -pattiny85 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:""" & path & "\t85_default.hex"":i -U lfuse:w:0xe1:m -U hfuse:w:0x5d:m -U efuse:w:0xfe:m""", AppWinStyle.MinimizedFocus)
 
                 Else
-                    Shell("cmd.exe /c" & path & "\avrdude -C" & path & "\avrdude.conf -v -pattiny85 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:" & path & "\t85_default.hex:i -U lfuse:w:0xe1:m -U hfuse:w:0x5d:m -U efuse:w:0xfe:m", AppWinStyle.MinimizedFocus)
+                    Shell("cmd.exe /c""""" & path & "\avrdude"" -C""" & path & "\avrdude.conf"" -v -pattiny85 -cstk500v1 -P" & SafePortName(ComboBox1.Text) & " -b19200 -Uflash:w:""" & path & "\t85_default.hex"":i -U lfuse:w:0xe1:m -U hfuse:w:0x5d:m -U efuse:w:0xfe:m""", AppWinStyle.MinimizedFocus)
 
                 End If
             End If
@@ -211,7 +211,7 @@ Public Class Form1
 
             ' Only micronucleus.exe is extracted here. The console is minimized, so the message
             ' box directs the user to it.
-            Shell("cmd.exe /c" & path & "\micronucleus - help", AppWinStyle.MinimizedFocus)
+            Shell("cmd.exe /c""""" & path & "\micronucleus"" --help""", AppWinStyle.MinimizedFocus)
             If langid = "en-US" Then
                 MsgBox("Check the minimized prompt screen. You should connect you board with the flashed Attiny")
             End If
@@ -226,7 +226,7 @@ Public Class Form1
     Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
         Dim langid As String = System.Threading.Thread.CurrentThread.CurrentCulture.Name
 
-        If langid = "en-US" Then
+        If langid <> "pt-BR" Then
             If CheckBox1.Checked = True Then
 
                 Dim soldrun As String

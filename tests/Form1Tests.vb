@@ -9,11 +9,13 @@ Public Class Form1Tests
         Return extracted.Any(Function(name) File.Exists(Path.Combine(temp, name)))
     End Function
 
-    ' Shows a new Form1 under the culture, as the language buttons do.
-    Shared Function Open(culture As String) As NewFlashBootloader.Form1
+    ' Shows a new Form1 under the culture, as the language buttons do; folder, if given, stands for
+    ' the user's temp folder.
+    Shared Function Open(culture As String, Optional folder As String = Nothing) As NewFlashBootloader.Form1
         Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo(culture)
         Threading.Thread.CurrentThread.CurrentUICulture = New CultureInfo(culture)
         Dim form As New NewFlashBootloader.Form1
+        If folder IsNot Nothing Then GetType(NewFlashBootloader.Form1).GetField("path", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, folder)
         form.Show()
         Return form
     End Function
@@ -116,6 +118,7 @@ Public Class Form1Tests
     <Theory>
     <InlineData("en-US", "Action canceled")>
     <InlineData("pt-BR", "Ação cancelada")>
+    <InlineData("de-DE", "Action canceled")>
     Sub FuseConfirmationNoUnchecksYesKeeps(culture As String, canceled As String)
         Dim form = Open(culture)
         Dim shown = Answering(DialogResult.No, Sub() form.CheckBox1.Checked = True)
@@ -148,12 +151,15 @@ Public Class Form1Tests
     <InlineData("Attiny 85", "attiny85", "t85_default", True, False)>
     <InlineData("Attiny 85", "attiny85", "t85_default", True, True)>
     Sub FlashWritesTheBootloaderAndFusesIntoTheChip(chip As String, device As String, hex As String, fuses As Boolean, console As Boolean)
-        Dim expected = Text.Encoding.ASCII.GetString(NewFlashBootloader.My.Resources.ResourceManager.GetObject(hex)).Split(vbLf).
+        Dim image As Byte() = NewFlashBootloader.My.Resources.ResourceManager.GetObject(hex)
+        Dim expected = Text.Encoding.ASCII.GetString(image).Split(vbLf).
             Where(Function(record) record.StartsWith(":10")).Select(Function(record) $"flash {record.Substring(3, 4)} {record.Substring(9, 32)}").ToList()
         expected.Add(If(fuses, "lfuse e1 hfuse 5d efuse fe", "lfuse 62 hfuse df efuse ff"))
         Dim socat = Process.Start(New ProcessStartInfo("socat", $"pty,link=COM3,raw,echo=0 ""EXEC:mono {Path.Combine(AppContext.BaseDirectory, "Device.exe")} {device}""") With {.UseShellExecute = False, .RedirectStandardError = True})
+        ' A temp folder whose name has a space, as with a profile name of two words.
+        Dim folder = Directory.CreateDirectory(Path.Combine(temp, "New Flash")).FullName
         Try
-            Dim form = Open("en-US")
+            Dim form = Open("en-US", folder)
             form.ComboBox1.Text = "COM3"
             form.ComboBox2.Text = chip
             form.CheckBox2.Checked = console
@@ -161,6 +167,7 @@ Public Class Form1Tests
             For flash = 1 To 2
                 form.Button1.PerformClick()
                 Assert.Equal(expected, Report(socat))
+                Assert.Equal(image, File.ReadAllBytes(Path.Combine(folder, hex & ".hex")))
             Next
             form.Close()
         Finally
