@@ -149,7 +149,7 @@ Public Class Form1
         If ComboBox1.Items.Count > 0 Then ComboBox1.SelectedIndex = 0
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Btn_Refresh.Click
+    Private Sub Btn_Refresh_Click(sender As Object, e As EventArgs) Handles Btn_Refresh.Click
         GetSerialPortNames()
     End Sub
 
@@ -194,7 +194,7 @@ Public Class Form1
         Process.Start("http://www.garvedex.com.br/")
     End Sub
 
-    Private Sub Button2_Click_1(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Dim langid As String = System.Threading.Thread.CurrentThread.CurrentCulture.Name
 
         If ComboBox1.Text = "" Then
