@@ -229,12 +229,11 @@ Public Class Form1
         If langid <> "pt-BR" Then
             If CheckBox1.Checked = True Then
 
-                Dim soldrun As String
-                soldrun = MsgBox("Are you sure you want to flash your Attiny with 6 pins? You will need a High Voltage Programmer in order to reset the chip again", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "GarveDex ask you to Confirm")
-                ' 6 is the numeric value of MsgBoxResult.Yes. Any other answer unchecks the box,
-                ' which raises this handler again with Checked False, so the prompt does not
-                ' repeat.
-                If soldrun = 6 Then
+                Dim answer As MsgBoxResult
+                answer = MsgBox("Are you sure you want to flash your Attiny with 6 pins? You will need a High Voltage Programmer in order to reset the chip again", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "GarveDex ask you to Confirm")
+                ' Any answer but Yes unchecks the box, which raises this handler again with Checked
+                ' False, so the prompt does not repeat.
+                If answer = MsgBoxResult.Yes Then
                 Else
                     MsgBox("Action canceled", MsgBoxStyle.Information, "Confirmed")
                     CheckBox1.CheckState = CheckState.Unchecked
@@ -245,9 +244,9 @@ Public Class Form1
         If langid = "pt-BR" Then
             If CheckBox1.Checked = True Then
 
-                Dim soldrun As String
-                soldrun = MsgBox("Você tem certeza que quer gravar seu Attiny com 6 pinos? Você precisará de um gravador de alta voltagem para resetar novamente", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.Critical, "GarveDex pede para você Confirmar")
-                If soldrun = 6 Then
+                Dim answer As MsgBoxResult
+                answer = MsgBox("Você tem certeza que quer gravar seu Attiny com 6 pinos? Você precisará de um gravador de alta voltagem para resetar novamente", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.Critical, "GarveDex pede para você Confirmar")
+                If answer = MsgBoxResult.Yes Then
                 Else
                     MsgBox("Ação cancelada", MsgBoxStyle.Information, "Confirme")
                     CheckBox1.CheckState = CheckState.Unchecked
